@@ -1,0 +1,93 @@
+Public Class frmLog
+
+    Private title As String
+    Private logCollection As EDEXConversieLib.EdexLogCollection
+
+    Enum LogType
+        Conversie
+        Validatie
+    End Enum
+
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+    End Sub
+    Public Sub New(ByVal title As String, ByVal logSoort As LogType)
+        MyBase.New()
+        InitializeComponent()
+        ' The order of these three adds fixes the icon indices that AddLogRegels uses: 0 is info,
+        ' 1 is warning and 2 is error.
+        imgDetails.Images.Add(DirectCast(GetResBitmap("Melding_info.mbmp"), Image))
+        imgDetails.Images.Add(DirectCast(GetResBitmap("Melding_waarschuwing.mbmp"), Image))
+        imgDetails.Images.Add(DirectCast(GetResBitmap("Melding_fout.mbmp"), Image))
+        lblTitle.Text = title
+    End Sub
+    Public Sub New(ByVal title As String, ByVal edexLogCollection As EDEXConversieLib.EdexLogCollection, ByVal logSoort As LogType)
+        ' Chained so the icons and title are set before any log lines are added.
+        Me.New(title, logSoort)
+        AddLogRegels(edexLogCollection)
+    End Sub
+
+    ''' <summary>
+    ''' Appends one row per log entry in collection order and never clears rows already shown.
+    ''' </summary>
+    Public Sub AddLogRegels(ByVal edexLogCollection As EDEXConversieLib.EdexLogCollection)
+        Dim item As ListViewItem
+        Dim edexLog As EDEXConversieLib.EdexLog
+        For Each edexLog In edexLogCollection
+            ' Start and stop markers and invalid values get the info icon, invalid keys and
+            ' business rules get the warning icon, and removed lines and XML syntax or structure
+            ' problems get the error icon.
+            Select Case edexLog.Log
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartConversie
+                    item = lvwDetails.Items.Add("Start conversie", 0)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartCodeSyntax
+                    item = lvwDetails.Items.Add("Start controle syntax", 0)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartCodeStructuur
+                    item = lvwDetails.Items.Add("Start controle structuur", 0)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartCodeBedrijfsregel
+                    item = lvwDetails.Items.Add("Start controle bedrijfsregels", 0)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.OpmerkingVerwijderdeRegel
+                    item = lvwDetails.Items.Add("Regel verwijderd", 2)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.OpmerkingOngeldigeKey
+                    item = lvwDetails.Items.Add("Key ongeldig", 1)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.OpmerkingOngeldigeWaarde
+                    item = lvwDetails.Items.Add("Waarde ongeldig", 0)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.CodeSyntax
+                    item = lvwDetails.Items.Add("XML syntax", 2)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.CodeStructuur
+                    item = lvwDetails.Items.Add("XML structuur", 2)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.CodeBedrijfsregel
+                    item = lvwDetails.Items.Add("Bedrijfsregel", 1)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopConversie
+                    item = lvwDetails.Items.Add("Stop conversie", 0)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopCodeSyntax
+                    item = lvwDetails.Items.Add("Stop controle syntax", 0)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopCodeStructuur
+                    item = lvwDetails.Items.Add("Stop controle structuur", 0)
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopCodeBedrijfsregel
+                    item = lvwDetails.Items.Add("Stop controle bedrijfsregels", 0)
+            End Select
+
+            ' Sub-items must follow the column order Tabel, Regelnr, Melding, because the item
+            ' text already fills the Log column.
+            item.SubItems.Add(edexLog.Tabel.ToString)
+            item.SubItems.Add(edexLog.RegelNr.ToString)
+            item.SubItems.Add(edexLog.Melding)
+        Next
+    End Sub
+
+    Private Function GetResBitmap(ByVal resourceName As String) As Bitmap
+        ' resource opvragen (wordt geretourneerd als stream)
+        Dim bronBitmap As Bitmap = New Bitmap(Me.GetType().Assembly.GetManifestResourceStream(Me.GetType().Namespace & "." & resourceName))
+        ' Drawing onto a fresh bitmap filled with the window colour makes transparent parts of the
+        ' resource blend with the list background.
+        GetResBitmap = New Bitmap(bronBitmap.Width, bronBitmap.Height)
+
+        Dim g As Graphics = Graphics.FromImage(GetResBitmap)
+        g.FillRectangle(New SolidBrush(SystemColors.Window), 0, 0, bronBitmap.Width, bronBitmap.Height)
+        g.DrawImage(bronBitmap, 0, 0)
+
+    End Function
+
+End Class
