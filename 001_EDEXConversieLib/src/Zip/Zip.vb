@@ -436,7 +436,7 @@ Public Class Zip
     End Property
 
     Protected Function CreateZipDiskRequiredEventArgs(ByVal number As Integer, ByVal zipFile As String, ByVal reason As DiscRequiredReason) As ZipDiskRequiredEventArgs
-        Return New ZipDiskRequiredEventArgs(number, zipFile, reason)
+        Return New ZipDiskRequiredEventArgs(number, zipFile, reason, False)
     End Function
 
     ''' <summary>
