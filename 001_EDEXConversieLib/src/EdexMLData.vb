@@ -208,7 +208,7 @@ Public Class EdexMLData
                     r(xnField.Name) = xnField.InnerText
                 Next
                 searchFor = "<groep " & xn.Attributes("key").OuterXml & ">"
-                groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbCr))
+                groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
                 r("h_regelnr") = groepTags.Length
                 Groep.Rows.Add(r)
             Next
@@ -234,7 +234,7 @@ Public Class EdexMLData
                 End Select
             Next
             searchFor = "<leerling " & xn.Attributes("key").OuterXml & ">"
-            groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbCr))
+            groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
             rLrl("h_regelnr") = groepTags.Length
             Leerling.Rows.Add(rLrl)
         Next
@@ -262,7 +262,7 @@ Public Class EdexMLData
                     End Select
                 Next
                 searchFor = "<leerkracht " & xn.Attributes("key").OuterXml & ">"
-                groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbCr))
+                groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
                 rLerkr("h_regelnr") = groepTags.Length
                 Leerkracht.Rows.Add(rLerkr)
             Next

@@ -144,7 +144,7 @@ Public Class EdexMLValidator
 
         If index = -1 Then Return 0
 
-        Return xmlText.Substring(0, index).Split(ControlChars.Cr).Length
+        Return xmlText.Substring(0, index).Split(ControlChars.Lf).Length
     End Function
 
     Public Function IsWellFormed_EdexML() As Boolean
@@ -243,9 +243,8 @@ Public Class EdexMLValidator
                                                  ) _
                                     )
 
-        xmlReader = New XmlTextReader(_strXmlFile) With {.Normalization = True, .XmlResolver = Nothing}
+        xmlReader = New XmlTextReader(_strXmlFile) With {.Normalization = True}
         validator = New XmlValidatingReader(xmlReader)
-        validator.XmlResolver = Nothing
 
         edexSchemaResolver = New EdexMLResolver
         ' The root schema is opened through EdexMLResolver, so it and every schema it includes
