@@ -475,7 +475,7 @@ Public Class frmEDEX
         edexConv.Edex2000Data.EDEXMapNaam = edexMap
         ' Searches for all file kinds here. The subset chosen on the Verwerk page is applied only
         ' when the conversion starts.
-        edexConv.Edex2000Data.EDEXBestanden = EDEXConversieLib.Edex2000Data.EDEXBestandenEnum.Alle
+        edexConv.Edex2000Data.EDEXBestanden = EDEXConversieLib.Edex2000Data.EDEXBestandenEnum.Alles
         If Not edexConv.Edex2000Data.SearchEDEXBestanden() Then
             lblVerwerkConvUitleg.Text = "Er staan geen EDEX2000 bestanden in de opgegeven map '" & edexMap & "'."
             Return False
@@ -576,11 +576,11 @@ Public Class frmEDEX
             End If
 
             If rbConvAlles.Checked Then
-                edexConv.Edex2000Data.EDEXBestanden = EDEXConversieLib.Edex2000Data.EDEXBestandenEnum.Alle
+                edexConv.Edex2000Data.EDEXBestanden = EDEXConversieLib.Edex2000Data.EDEXBestandenEnum.Alles
             ElseIf rbConvLrlEnGrp.Checked Then
-                edexConv.Edex2000Data.EDEXBestanden = EDEXConversieLib.Edex2000Data.EDEXBestandenEnum.LlEnGrAlsLlGr
+                edexConv.Edex2000Data.EDEXBestanden = EDEXConversieLib.Edex2000Data.EDEXBestandenEnum.LeerlingEnGroep
             ElseIf rbConvLrl.Checked Then
-                edexConv.Edex2000Data.EDEXBestanden = EDEXConversieLib.Edex2000Data.EDEXBestandenEnum.LlAlsLln
+                edexConv.Edex2000Data.EDEXBestanden = EDEXConversieLib.Edex2000Data.EDEXBestandenEnum.Leerling
             End If
 
             ' The EDEXML file is written only when the conversion reports success. The counts and

@@ -41,31 +41,31 @@ Public Class frmLog
             Select Case edexLog.Log
                 Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartConversie
                     item = lvwDetails.Items.Add("Start conversie", 0)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartCodeSyntax
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartWellFormed
                     item = lvwDetails.Items.Add("Start controle syntax", 0)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartCodeStructuur
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartValidation
                     item = lvwDetails.Items.Add("Start controle structuur", 0)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartCodeBedrijfsregel
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StartBusinessRules
                     item = lvwDetails.Items.Add("Start controle bedrijfsregels", 0)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.OpmerkingVerwijderdeRegel
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.RegelVerwijderd
                     item = lvwDetails.Items.Add("Regel verwijderd", 2)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.OpmerkingOngeldigeKey
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.KeyOngelding
                     item = lvwDetails.Items.Add("Key ongeldig", 1)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.OpmerkingOngeldigeWaarde
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.WaardeOngeldig
                     item = lvwDetails.Items.Add("Waarde ongeldig", 0)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.CodeSyntax
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.XmlSyntax
                     item = lvwDetails.Items.Add("XML syntax", 2)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.CodeStructuur
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.XmlSchema
                     item = lvwDetails.Items.Add("XML structuur", 2)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.CodeBedrijfsregel
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.Bedrijfsregel
                     item = lvwDetails.Items.Add("Bedrijfsregel", 1)
                 Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopConversie
                     item = lvwDetails.Items.Add("Stop conversie", 0)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopCodeSyntax
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopWellFormed
                     item = lvwDetails.Items.Add("Stop controle syntax", 0)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopCodeStructuur
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopValidation
                     item = lvwDetails.Items.Add("Stop controle structuur", 0)
-                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopCodeBedrijfsregel
+                Case EDEXConversieLib.EdexLog.EDEXLogEnum.StopBusinessRules
                     item = lvwDetails.Items.Add("Stop controle bedrijfsregels", 0)
             End Select
 
