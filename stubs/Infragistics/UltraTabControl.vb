@@ -54,37 +54,25 @@ Namespace Win.UltraWinTabControl
         End Function
     End Class
 
-    Public Class ActiveTabChangingEventArgs
-        Inherits CancelEventArgs
-
-        Private ReadOnly _tab As UltraTab
-
-        Public Sub New(ByVal tab As UltraTab)
-            _tab = tab
-        End Sub
-
-        ''' <summary>The tab that is about to become the selected one.</summary>
-        Public ReadOnly Property Tab As UltraTab
-            Get
-                Return _tab
-            End Get
-        End Property
-    End Class
-
     Public Class ActiveTabChangedEventArgs
         Inherits EventArgs
 
-        Private ReadOnly _tab As UltraTab
-
         Public Sub New(ByVal tab As UltraTab)
-            _tab = tab
+            Me.Tab = tab
         End Sub
 
         Public ReadOnly Property Tab As UltraTab
-            Get
-                Return _tab
-            End Get
-        End Property
+    End Class
+
+    ''' <summary>Tab is the tab about to become the selected one; Cancel keeps the old one.</summary>
+    Public Class ActiveTabChangingEventArgs
+        Inherits ActiveTabChangedEventArgs
+
+        Public Sub New(ByVal tab As UltraTab)
+            MyBase.New(tab)
+        End Sub
+
+        Public Property Cancel As Boolean
     End Class
 
     ''' <summary>A tab's page, painted with the owning control's Appearance.</summary>

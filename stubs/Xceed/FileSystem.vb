@@ -439,70 +439,43 @@ Namespace FileSystem
 
     ''' <summary>How far a copy has come, in percent.</summary>
     Public Class ProgressionInfo
-        Private ReadOnly _percent As Byte
-
         Friend Sub New(ByVal done As Long, ByVal total As Long)
-            _percent = CByte(If(total <= 0, 100, Math.Min(100, done * 100 \ total)))
+            Percent = CByte(If(total <= 0, 100, Math.Min(100, done * 100 \ total)))
         End Sub
 
         Public ReadOnly Property Percent As Byte
-            Get
-                Return _percent
-            End Get
-        End Property
     End Class
 
     Public Class ItemProgressionEventArgs
         Inherits EventArgs
-        Private ReadOnly _currentItem As AbstractFile
-        Private ReadOnly _allItems As ProgressionInfo
 
         Friend Sub New(ByVal currentItem As AbstractFile, ByVal allItems As ProgressionInfo)
-            _currentItem = currentItem
-            _allItems = allItems
+            Me.CurrentItem = currentItem
+            Me.AllItems = allItems
         End Sub
 
         Public ReadOnly Property CurrentItem As AbstractFile
-            Get
-                Return _currentItem
-            End Get
-        End Property
-
         Public ReadOnly Property AllItems As ProgressionInfo
-            Get
-                Return _allItems
-            End Get
-        End Property
     End Class
 
     Public Class ByteProgressionEventArgs
         Inherits EventArgs
-        Private ReadOnly _allFilesBytes As ProgressionInfo
 
         Friend Sub New(ByVal allFilesBytes As ProgressionInfo)
-            _allFilesBytes = allFilesBytes
+            Me.AllFilesBytes = allFilesBytes
         End Sub
 
         Public ReadOnly Property AllFilesBytes As ProgressionInfo
-            Get
-                Return _allFilesBytes
-            End Get
-        End Property
     End Class
 
     Public Class ItemExceptionEventArgs
         Inherits EventArgs
-        Private ReadOnly _exception As Exception
 
         Friend Sub New(ByVal exception As Exception)
-            _exception = exception
+            Me.Exception = exception
         End Sub
 
         Public ReadOnly Property Exception As Exception
-            Get
-                Return _exception
-            End Get
-        End Property
 
         ''' <summary>What the copy does with the item: skip it (the default) or try it again.</summary>
         Public Property Action As ItemExceptionAction = ItemExceptionAction.CancelItem
