@@ -493,8 +493,8 @@ Public Class frmEDEX
                 aantal -= 1
             End If
             ' Index 0 is "1991-1992", so the index is year minus 1991. Only years 1991..2019 map
-            ' to an item in the list.
-            cbSchooljaar.SelectedIndex = aantal - 1991
+            ' to an item in the list; a later year leaves no year selected.
+            If aantal - 1991 < cbSchooljaar.Items.Count Then cbSchooljaar.SelectedIndex = aantal - 1991
         End If
 
         lblVerwerkConvUitleg.Visible = False
@@ -761,7 +761,7 @@ Public Class frmEDEX
 
             isResultaat = True
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         Finally
             Me.Cursor = Cursors.Default
         End Try

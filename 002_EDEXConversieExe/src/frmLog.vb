@@ -79,14 +79,20 @@ Public Class frmLog
 
     Private Function GetResBitmap(ByVal resourceName As String) As Bitmap
         ' resource opvragen (wordt geretourneerd als stream)
-        Dim bronBitmap As Bitmap = New Bitmap(Me.GetType().Assembly.GetManifestResourceStream(Me.GetType().Namespace & "." & resourceName))
+        Dim bronStream As IO.Stream = Me.GetType().Assembly.GetManifestResourceStream(Me.GetType().Namespace & "." & resourceName)
+        Dim bronBitmap As Bitmap = New Bitmap(bronStream)
         ' Drawing onto a fresh bitmap filled with the window colour makes transparent parts of the
         ' resource blend with the list background.
         GetResBitmap = New Bitmap(bronBitmap.Width, bronBitmap.Height)
 
         Dim g As Graphics = Graphics.FromImage(GetResBitmap)
-        g.FillRectangle(New SolidBrush(SystemColors.Window), 0, 0, bronBitmap.Width, bronBitmap.Height)
+        Dim brush As New SolidBrush(SystemColors.Window)
+        g.FillRectangle(brush, 0, 0, bronBitmap.Width, bronBitmap.Height)
         g.DrawImage(bronBitmap, 0, 0)
+        brush.Dispose()
+        g.Dispose()
+        bronBitmap.Dispose()
+        bronStream.Close()
 
     End Function
 

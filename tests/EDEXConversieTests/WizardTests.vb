@@ -68,6 +68,21 @@ Public Class WizardTests
                 Assert.Equal("Regel verwijderd", details.lvwDetails.Items(4).Text)
             End Using
         End Using
+
+        ' Files that give no single school year and were written after the list's last year
+        ' leave the year to choose.
+        map = KopieVanEdex2000Map()
+        Dim groepen As String = Path.Combine(map, "EdexGRw.txt")
+        File.WriteAllText(groepen, File.ReadAllText(groepen).Replace("2008-2009", "2007-2008"))
+        File.SetLastWriteTime(Path.Combine(map, "EdexLLw.txt"), #9/1/2024#)
+        Using form As New frmEDEX
+            form.Show()
+            form.txtEdexMap.Text = map
+            form.btnVolgende.PerformClick()
+            Assert.Equal("VerwerkConv", form.tabWizard.SelectedTab.Key)
+            Assert.True(form.pnlVerwerkConv.Visible)
+            Assert.Equal(-1, form.cbSchooljaar.SelectedIndex)
+        End Using
     End Sub
 
     <Theory>
@@ -138,6 +153,20 @@ Public Class WizardTests
                 Assert.Equal(log.Length, details.lvwDetails.Items.Count)
                 Assert.Equal(8, details.lvwDetails.Items.Cast(Of ListViewItem)().Count(Function(i) i.Text = "Bedrijfsregel"))
             End Using
+        End Using
+
+        ' A log that can't be written is said in a message.
+        File.Delete(Path.ChangeExtension(bestand, Nothing) & "_controle.log")
+        Directory.CreateDirectory(Path.ChangeExtension(bestand, Nothing) & "_controle.log")
+        Using form As New frmEDEX
+            form.Show()
+            form.txtEdexmlBestand.Text = bestand
+            form.btnVolgende.PerformClick()
+            Dim melding As Timer = Beantwoord(DialogResult.OK)
+            form.btnVoltooien.PerformClick()
+            Dim gemeld As Boolean = Not melding.Enabled
+            melding.Stop()
+            Assert.True(gemeld)
         End Using
     End Sub
 
