@@ -185,7 +185,7 @@ Public Class EdexMLData
         myDocument.Load(edexmlBestand)
         ' The whole file is read again as plain text because XmlDocument does not keep line
         ' positions, and the line numbers in the log come from this text.
-        Dim asText As String = New StreamReader(edexmlBestand).ReadToEnd
+        Dim asText As String = File.ReadAllText(edexmlBestand)
         Dim groepTags As String()
         Dim searchFor As String
 
@@ -351,9 +351,10 @@ Public Class EdexMLData
                     Dim jaargroep As String = LeerlingRow("jaargroep").ToString
                     If jaargroep.Length = 0 AndAlso LeerlingRow("groep").ToString.Length > 0 Then
                         ' When the pupil has no jaargroep of its own, it comes from the first
-                        ' group row whose key equals the pupil's groep. That key must exist in
-                        ' Groep.
-                        jaargroep = Groep.Select("key = '" & LeerlingRow("groep").ToString & "'")(0)("jaargroep").ToString
+                        ' group row whose key equals the pupil's groep. Without such a row the
+                        ' jaargroep stays empty.
+                        Dim groepRows As DataRow() = Groep.Select("key = '" & LeerlingRow("groep").ToString & "'")
+                        If groepRows.Length > 0 Then jaargroep = groepRows(0)("jaargroep").ToString
                     End If
                     If jaargroep.Length > 0 AndAlso IsNumeric(jaargroep) Then
                         ' Expected age is jaargroep + 4, with 2 subtracted first from values

@@ -133,6 +133,7 @@ Public Class EdexMLValidator
     Private Sub GetRegelNrElementen()
         Dim file As New StreamReader(_strXmlFile)
         Dim xmlText As String = file.ReadToEnd
+        file.Close()
         Me.regelSchool = GetRegelNrElement(xmlText, "school")
         Me.regelGroepen = GetRegelNrElement(xmlText, "groepen")
         Me.regelLeerlingen = GetRegelNrElement(xmlText, "leerlingen")
@@ -258,12 +259,13 @@ Public Class EdexMLValidator
         AddHandler validator.ValidationEventHandler, AddressOf XmlValidatingReader_ValidationEventHandler
         validator.ValidationType = ValidationType.Schema
 
-        ' An exception that ends reading early is not logged; only errors passed to the
-        ' handler make the file invalid.
+        ' An exception that ends reading early is not logged, but it makes the file invalid as
+        ' the errors passed to the handler do.
         Try
             Do While validator.Read()
             Loop
         Catch ex As Exception
+            IsNotValid = True
         End Try
 
         validator.Close()
@@ -278,7 +280,7 @@ Public Class EdexMLValidator
                                                  ) _
                                     )
 
-        ' IsNotValid is reset before reading and only the handler sets it.
+        ' IsNotValid is reset before reading and set by the handler or by an exception.
         Me._IsValid = Not Me.IsNotValid
         Return Me._IsValid
 

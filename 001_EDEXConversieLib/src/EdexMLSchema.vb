@@ -53,6 +53,7 @@ Public Class EdexMLSchema
             Dim m_Return(CInt(m_stream.Length - 1)) As Byte
             m_stream.Position = 0
             m_stream.Read(m_Return, 0, CInt(m_stream.Length))
+            m_readStream.Close()
             Return m_Return
         End Function
     End Class

@@ -245,10 +245,10 @@ Public Class FileIO
             Try
 
                 fFileInfo = New IO.FileInfo(FileNameorPath)
+                ' A file that is missing before the probe is removed after it; an existing file
+                ' is kept.
+                Dim bDelete As Boolean = Not fFileInfo.Exists
                 fFileStream = New IO.FileStream(FileNameorPath, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
-                ' A file that is missing or empty at this point is removed after the probe; a
-                ' file with content is kept.
-                Dim bDelete As Boolean = Not fFileInfo.Exists Or fFileInfo.Length = 0
                 If fFileStream.CanWrite Then
                     fFileStream.Close()
                     If bDelete Then fFileInfo.Delete()
@@ -273,9 +273,14 @@ Public Class FileIO
                     If (fDriveInfo.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then Exit Try
                     Return True
                 Else
-                    ' A missing directory is probed by creating it and then deleting it again.
+                    ' A missing directory is probed by creating it and then deleting it again,
+                    ' with every missing parent that the probe created.
+                    Dim created As IO.DirectoryInfo = fDriveInfo
+                    Do While created.Parent IsNot Nothing AndAlso Not created.Parent.Exists
+                        created = created.Parent
+                    Loop
                     IO.Directory.CreateDirectory(FileNameorPath)
-                    If IO.Directory.Exists(FileNameorPath) Then IO.Directory.Delete(FileNameorPath)
+                    If IO.Directory.Exists(created.FullName) Then IO.Directory.Delete(created.FullName, True)
                     Return True
                 End If
             Catch ex As Exception

@@ -111,6 +111,10 @@ Public Class ConversieTests
         fout = validator.EDEXLogCollection.Cast(Of EdexLog)().Single(Function(l) l.Log = EdexLog.EDEXLogEnum.XmlSchema)
         Assert.Equal(EdexLog.EDEXTabelEnum.Groep, fout.Tabel)
         Assert.Equal(11, fout.RegelNr)
+
+        ' The checked file is free again, so its user can mend it and check once more.
+        File.WriteAllText(schema, origineel)
+        Assert.True(validator.Controleer(schema))
     End Sub
 
     <Fact>
@@ -129,6 +133,13 @@ Public Class ConversieTests
             "Bedrijfsregel|Groep|10|Groepsnaam 'Groep 3' komt vaker voor. Groepsnaam gewijzigd in 'Groep 3[4]'"}, Meldingen(data.EDEXLogCollection))
         Assert.Equal(6, data.AantalFoutenBusinessRules.Leerling)
         Assert.Equal(2, data.AantalFoutenBusinessRules.Groep)
+
+        ' A pupil whose group is not in the file has no jaargroep to compare the age with.
+        Dim zonderGroep As String = Path.Combine(NieuweMap(), "zondergroep.xml")
+        File.WriteAllText(zonderGroep, File.ReadAllText(Path.Combine(DataMap, "Bedrijfsregels.xml")).Replace("<geboortedatum>2004-01-01</geboortedatum><groep key=""8""/>", "<geboortedatum>2004-01-01</geboortedatum><groep key=""9""/>"))
+        data.Load(zonderGroep)
+        Assert.False(data.CheckBusinessRules())
+        Assert.Equal(5, data.AantalFoutenBusinessRules.Leerling)
     End Sub
 
     <Fact>

@@ -99,7 +99,7 @@ Public Class Zip
             End If
 
             ' zip files
-            dFolder.CopyFilesTo(dir, False, True, filename)
+            dFolder.CopyFilesTo(dir, False, True, InputFile.Name)
             Return True
 
         Catch ex As Exception
@@ -156,7 +156,7 @@ Public Class Zip
                 ' closed on success.
                 Dim fileBuffer(CInt(stream.Length - 1)) As Byte
                 stream.Position = 0
-                stream.Read(fileBuffer, 0, fileBuffer.Length)
+                fileBuffer = New BinaryReader(stream).ReadBytes(fileBuffer.Length)
                 fStream.Write(fileBuffer, 0, fileBuffer.Length)
                 stream.Close()
             Catch x As Exception
@@ -197,9 +197,9 @@ Public Class Zip
             Dim fStream As System.IO.Stream
             Try
                 fStream = file.OpenWrite(True)
-                ' Text is encoded with the system ANSI code page, and the byte count written is
-                ' taken from the number of characters.
-                fStream.Write(Encoding.Default.GetBytes(value), 0, value.Length)
+                ' Text is encoded with the system ANSI code page.
+                Dim bytes As Byte() = Encoding.Default.GetBytes(value)
+                fStream.Write(bytes, 0, bytes.Length)
             Catch x As Exception
                 LastException = x
                 Return False
@@ -353,6 +353,7 @@ Public Class Zip
 
     Function ZipToFile(ByVal filename As String, Optional ByVal password As String = Nothing, Optional ByVal comment As String = Nothing, Optional ByVal eraseRemovableMediaFirst As Boolean = True) As Boolean
         blnZipping = True
+        _blnEraseRemovableMedia = False
         WaitUtilDiskIsInserted(filename)
         ' Erasing happens before the archive file is created, so the new archive is not deleted
         ' with the old files. A failure to erase stops the zip and leaves the reason in
@@ -474,7 +475,7 @@ Public Class Zip
             Dim EventArgs As ZipItemExceptionEventArgs = New ZipItemExceptionEventArgs(e.Exception)
             RaiseEvent ZipItemException(Me, EventArgs)
 
-            ' Unless a handler sets Cancel, the failed item is retried.
+            ' Cancel starts True, so the failed item is retried only when a handler sets it to False.
             If EventArgs.Cancel = False Then
                 e.Action = Xceed.FileSystem.ItemExceptionAction.RetryItem ' retry extracting current item
             Else
@@ -606,7 +607,8 @@ Public Class Zip
         Try
             ' A disk is identified by path, last write time and size joined with "|". An unchanged
             ' signature means the same medium is still in the drive. A changed one is stored, so
-            ' the next disk is compared against it. Any error falls through to the default False.
+            ' the next disk is compared against it. A file that can't be read, such as an archive
+            ' not yet written on a new disk, means another medium.
             If previousDiskNameDateSize = f.FullName & "|" & f.LastWriteDateTime & "|" & f.Size Then
                 Return False
             Else
@@ -615,7 +617,7 @@ Public Class Zip
             End If
 
         Catch
-            'Ignore errors
+            Return True
         End Try
     End Function
 

@@ -29,7 +29,7 @@ Namespace Zip
             Get
                 ' Only the last three characters are compared, ignoring case, so "a.XML" and also
                 ' "dataxml" count as xmlFile.
-                If _f.Name.Substring(_f.Name.Length - 3, 3).ToLower = "xml" Then
+                If _f.Name.ToLower.EndsWith("xml") Then
                     Type = ItemType.xmlFile
                 Else
                     Type = ItemType.file
@@ -68,16 +68,19 @@ Namespace Zip
         End Function
         Public Function GetByteContent() As Byte()
             Dim s As Stream = _f.OpenRead
-            ' Read may return fewer bytes than asked for, so the loop repeats until the buffer is
-            ' full or Read returns 0. Bytes left unread stay zero.
-            GetByteContent = New Byte(s.Length - 1) {}
-            Dim offset As Integer = 0
-            Do While offset < GetByteContent.Length
-                Dim bytesRead As Integer = s.Read(GetByteContent, offset, GetByteContent.Length - offset)
-                If bytesRead <= 0 Then Exit Do
-                offset += bytesRead
-            Loop
-            s.Close()
+            Try
+                ' Read may return fewer bytes than asked for, so the loop repeats until the buffer is
+                ' full or Read returns 0. Bytes left unread stay zero.
+                GetByteContent = New Byte(s.Length - 1) {}
+                Dim offset As Integer = 0
+                Do While offset < GetByteContent.Length
+                    Dim bytesRead As Integer = s.Read(GetByteContent, offset, GetByteContent.Length - offset)
+                    If bytesRead <= 0 Then Exit Do
+                    offset += bytesRead
+                Loop
+            Finally
+                s.Close()
+            End Try
         End Function
         Public Function GetDataSet() As System.Data.DataSet
             Dim s As Stream = Nothing
