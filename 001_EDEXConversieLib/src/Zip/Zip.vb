@@ -154,9 +154,8 @@ Public Class Zip
                 ' Reads the whole stream from position 0, so it must be seekable and at most Int32
                 ' bytes long. An empty stream gives a zero-length buffer. The caller's stream is
                 ' closed on success.
-                Dim fileBuffer(CInt(stream.Length - 1)) As Byte
                 stream.Position = 0
-                fileBuffer = New BinaryReader(stream).ReadBytes(fileBuffer.Length)
+                Dim fileBuffer() As Byte = New BinaryReader(stream).ReadBytes(CInt(stream.Length))
                 fStream.Write(fileBuffer, 0, fileBuffer.Length)
                 stream.Close()
             Catch x As Exception
