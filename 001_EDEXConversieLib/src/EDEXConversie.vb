@@ -344,7 +344,7 @@ Public Class EdexConversie
     Private Sub FillTypedDatatableLL()
 
         Dim doRow As Boolean
-        Dim isVakAan_dataChanged As Boolean = False
+        Dim postcodenlChanged As Boolean = False
 
         If _edex2000Data.Leerling.Rows.Count = 0 Then Exit Sub
 
@@ -381,7 +381,7 @@ Public Class EdexConversie
                 drw = _edexMLData.Leerling.NewRow
 
                 ' Key
-                drw.Item("key") = CheckPKey(CType(oldRow.Item("edex_leerlingkey").ToString, String), regelnr)
+                drw.Item("key") = CheckPKey(oldRow.Item("edex_leerlingkey").ToString, regelnr)
 
                 ' Achternaam
                 drw.Item("achternaam") = ConvValue("edex_achternaam", oldRow, EDEXTabelEnum.Leerling, regelnr, _AantalLL)
@@ -414,10 +414,10 @@ Public Class EdexConversie
                 drw.Item("gewicht") = ConvValue("edex_gewicht", oldRow, EDEXTabelEnum.Leerling, regelnr, _AantalLL)
 
                 ' Postcodenl
-                newValue = ConvValue("edex_postcodenl", oldRow, EDEXTabelEnum.Leerling, regelnr, _AantalLL, isVakAan_dataChanged)
+                newValue = ConvValue("edex_postcodenl", oldRow, EDEXTabelEnum.Leerling, regelnr, _AantalLL, postcodenlChanged)
                 ' An invalid postcodenl is kept as raw trimmed text in postcodeoverig instead of
                 ' being lost.
-                If Not isVakAan_dataChanged Then
+                If Not postcodenlChanged Then
                     drw.Item("postcodenl") = newValue
                 Else
                     drw.Item("postcodeoverig") = oldRow.Item("edex_postcodenl").ToString.Trim
@@ -505,7 +505,7 @@ Public Class EdexConversie
                 drw = _edexMLData.Groep.NewRow
 
                 ' Key
-                drw.Item("key") = CheckPKey(CType(oldRow.Item("edex_groepskey").ToString, String), regelnr)
+                drw.Item("key") = CheckPKey(oldRow.Item("edex_groepskey").ToString, regelnr)
 
                 ' Naam
                 drw.Item("naam") = ConvValue("edex_naam", oldRow, EDEXTabelEnum.Groep, regelnr, _AantalGR)
@@ -514,7 +514,7 @@ Public Class EdexConversie
                 drw.Item("jaargroep") = ConvValue("edex_jaargroep", oldRow, EDEXTabelEnum.Groep, regelnr, _AantalGR, , jaargroep, True)
 
                 ' Schooljaar
-                Drw.Item("schooljaar") = ConvValue("edex_schooljaar", oldRow, EDEXTabelEnum.Groep, regelnr, _AantalGR, , orgValue)
+                drw.Item("schooljaar") = ConvValue("edex_schooljaar", oldRow, EDEXTabelEnum.Groep, regelnr, _AantalGR, , orgValue)
 
                 ' Remember Schooljaar and Brincode for generating SCH info
                 CheckSchooljaarAndBrincode(drw("schooljaar"), oldRow("edex_brincode"), oldRow("edex_dependancecode"))
@@ -575,16 +575,16 @@ Public Class EdexConversie
                 drw = _edexMLData.Leerkracht.NewRow
 
                 ' Key
-                drw.Item("key") = CheckPKey(CType(oldRow.Item("edex_leerkrachtkey").ToString, String), regelnr)
+                drw.Item("key") = CheckPKey(oldRow.Item("edex_leerkrachtkey").ToString, regelnr)
 
                 ' Achternaam
-                Drw.Item("achternaam") = ConvValue("edex_achternaam", oldRow, EDEXTabelEnum.Leerkracht, regelnr, _AantalLK)
+                drw.Item("achternaam") = ConvValue("edex_achternaam", oldRow, EDEXTabelEnum.Leerkracht, regelnr, _AantalLK)
 
                 ' Voorvoegsel
-                Drw.Item("voorvoegsel") = ConvValue("edex_voorvoegsel", oldRow, EDEXTabelEnum.Leerkracht, regelnr, _AantalLK)
+                drw.Item("voorvoegsel") = ConvValue("edex_voorvoegsel", oldRow, EDEXTabelEnum.Leerkracht, regelnr, _AantalLK)
 
                 ' Roepnaam
-                Drw.Item("roepnaam") = ConvValue("edex_roepnaam", oldRow, EDEXTabelEnum.Leerkracht, regelnr, _AantalLK)
+                drw.Item("roepnaam") = ConvValue("edex_roepnaam", oldRow, EDEXTabelEnum.Leerkracht, regelnr, _AantalLK)
 
                 ' Remember Schooljaar and Brincode for generating SCH info
                 CheckSchooljaarAndBrincode(System.DBNull.Value, oldRow("edex_brincode"), oldRow("edex_dependancecode"))
@@ -690,13 +690,11 @@ Public Class EdexConversie
 
     Private Sub FillTypedDatatableSCH()
 
-        Dim d As DateTime
         Dim dtm As String
         Dim drw As DataRow
 
         ' Create new datetime stamp
-        d = Date.Now
-        dtm = d.ToString(XMLDatumTijdFormaat)
+        dtm = Date.Now.ToString(XMLDatumTijdFormaat)
 
         ' Create the row
         drw = _edexMLData.School
@@ -716,8 +714,6 @@ Public Class EdexConversie
         drw("auteur") = "Edex2XML toolkit"
         drw("xsdversie") = "1.03"
         drw("commentaar") = "Conversie EDEX2000 -> EDEXML V1.03"
-
-        drw = Nothing
 
     End Sub
 
@@ -871,7 +867,7 @@ Public Class EdexConversie
     Private Sub LaadConversieTabellen()
 
         ' Load the conversion tables
-        Dim s As System.IO.StreamReader = New System.IO.StreamReader(Me.GetType.Assembly.GetManifestResourceStream(Me.GetType.Namespace & "." & "ConvEdex.xml"))
+        Dim s As System.IO.StreamReader = New System.IO.StreamReader(Me.GetType.Assembly.GetManifestResourceStream(Me.GetType.Namespace & ".ConvEdex.xml"))
         Dim xdKeyConv As New System.Xml.XmlDocument
         xdKeyConv.LoadXml(s.ReadToEnd)
         s.Close()
@@ -980,7 +976,7 @@ Public Class EdexConversie
                                Optional ByRef orgValue As String = "", Optional ByVal logChanges As Boolean = True) As Object
 
         Dim returnValue As Object
-        Dim tmpStr1 As String
+        Dim logLabel As String
 
         ' The trimmed raw text is passed back through orgValue. Callers use it for the
         ' postcodeoverig fallback and for key checks.
@@ -1037,11 +1033,11 @@ Public Class EdexConversie
                             _EDEXLogCollection.Add(New EdexLog(EDEXLogEnum.WaardeOngeldig, tabel, regelnr, 0, "Ongeldige Postcodenl '" & orgValue & "' is opgeslagen bij Postcodeoverig"))
                         Case Else
                             aantal.Info += 1
-                            tmpStr1 = columnName.Replace("edex_", "")
+                            logLabel = columnName.Replace("edex_", "")
                             ' This turns the column name into a log label, for example
                             ' "edex_geboortedatum" becomes "Geboortedatum".
-                            tmpStr1 = tmpStr1.Substring(0, 1).ToUpper + tmpStr1.Substring(1)
-                            _EDEXLogCollection.Add(New EdexLog(EDEXLogEnum.WaardeOngeldig, tabel, regelnr, 0, tmpStr1 & " is gecorrigeerd: '" & orgValue & "' -> '" & returnValue.ToString & "'"))
+                            logLabel = logLabel.Substring(0, 1).ToUpper + logLabel.Substring(1)
+                            _EDEXLogCollection.Add(New EdexLog(EDEXLogEnum.WaardeOngeldig, tabel, regelnr, 0, logLabel & " is gecorrigeerd: '" & orgValue & "' -> '" & returnValue.ToString & "'"))
                     End Select
                 Else
                     dataChanged = False

@@ -262,7 +262,7 @@ Public Class Edex2000Data
     Dim drUntyped As DataRow
     Dim drEdex2000 As DataRow
     Dim dtEdex2000 As DataTable
-    Dim oddEven As String = Nothing
+    Dim vorigeInhoud As String = Nothing
     Dim edexEncoding As Encoding
 
 
@@ -304,23 +304,23 @@ Public Class Edex2000Data
     edexFile.Close()
     dtEdex2000.DefaultView.Sort = "edex_inhoud, edex_regelnr"
     For Each drv As DataRowView In dtEdex2000.DefaultView
-      If Not oddEven Is Nothing AndAlso _
-          drv("edex_inhoud").ToString() = oddEven Then
+      If Not vorigeInhoud Is Nothing AndAlso _
+          drv("edex_inhoud").ToString() = vorigeInhoud Then
         drv("edex_dubbel") = True
       End If
-      oddEven = drv("edex_inhoud").ToString()
+      vorigeInhoud = drv("edex_inhoud").ToString()
     Next
     ' Walks Rows, not the sorted view, so output rows keep file order.
     For Each drEdex2000 In dtEdex2000.Rows
-      Dim aantal As Integer = 0
+      Dim positie As Integer = 0
       drUntyped = dtUntyped.NewRow
       ' The edex_ widths must not add up to more than maxRecLen, or Substring throws. For pupils
       ' they total exactly 145.
       For Each dc As DataColumn In dtUntyped.Columns
         If dc.ColumnName.StartsWith("edex_") Then
           drUntyped(dc.ColumnName) = _
-              drEdex2000("edex_inhoud").ToString.Substring(aantal, dc.MaxLength).Trim
-          aantal += dc.MaxLength
+              drEdex2000("edex_inhoud").ToString.Substring(positie, dc.MaxLength).Trim
+          positie += dc.MaxLength
         End If
       Next
       drUntyped("h_edex_regelnr") = drEdex2000("edex_regelnr")
@@ -336,11 +336,11 @@ Public Class Edex2000Data
   Private Function IsFileANSI(ByVal filename As String) As Boolean
     Dim win As Encoding = Encoding.GetEncoding(1252)
     Dim edexBestand As StreamReader = New StreamReader(filename, win)
-    Dim Rmk As String = edexBestand.ReadToEnd
+    Dim inhoud As String = edexBestand.ReadToEnd
     edexBestand.Close()
     Dim i As Integer
     For i = 127 To 166
-      If 0 <= Rmk.IndexOf(Chr(i)) Then
+      If 0 <= inhoud.IndexOf(Chr(i)) Then
         Return False
       End If
     Next

@@ -186,7 +186,7 @@ Public Class EdexMLData
         ' The whole file is read again as plain text because XmlDocument does not keep line
         ' positions, and the line numbers in the log come from this text.
         Dim asText As String = File.ReadAllText(edexmlBestand)
-        Dim groepTags As String()
+        Dim voorgaandeRegels As String()
         Dim searchFor As String
 
         ' School
@@ -208,8 +208,8 @@ Public Class EdexMLData
                     r(xnField.Name) = xnField.InnerText
                 Next
                 searchFor = "<groep " & xn.Attributes("key").OuterXml & ">"
-                groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
-                r("h_regelnr") = groepTags.Length
+                voorgaandeRegels = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
+                r("h_regelnr") = voorgaandeRegels.Length
                 Groep.Rows.Add(r)
             Next
         End If
@@ -234,8 +234,8 @@ Public Class EdexMLData
                 End Select
             Next
             searchFor = "<leerling " & xn.Attributes("key").OuterXml & ">"
-            groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
-            rLrl("h_regelnr") = groepTags.Length
+            voorgaandeRegels = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
+            rLrl("h_regelnr") = voorgaandeRegels.Length
             Leerling.Rows.Add(rLrl)
         Next
 
@@ -262,8 +262,8 @@ Public Class EdexMLData
                     End Select
                 Next
                 searchFor = "<leerkracht " & xn.Attributes("key").OuterXml & ">"
-                groepTags = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
-                rLerkr("h_regelnr") = groepTags.Length
+                voorgaandeRegels = asText.Substring(0, asText.IndexOf(searchFor)).Split(CChar(vbLf))
+                rLerkr("h_regelnr") = voorgaandeRegels.Length
                 Leerkracht.Rows.Add(rLerkr)
             Next
         End If
@@ -279,8 +279,7 @@ Public Class EdexMLData
         If value.Length = 6 Then
             Return Regex.IsMatch(value, "([0-9]{4})([A-Z]{2})")
         End If
-        Dim b As Boolean
-        Return b
+        Return False
     End Function
 
     ''' <summary>
@@ -334,18 +333,18 @@ Public Class EdexMLData
         Dim result As Boolean = True
         Dim msg As String
 
-        Dim GeboortedatumEersteSchooldag As Date
-        Dim Referentiedatum As Date
+        Dim Geboortedatum As Date
+        Dim Uitstroomdatum As Date
 
         For Each LeerlingRow As DataRow In Leerling.Rows
             If LeerlingRow("geboortedatum").ToString.Length > 0 Then
                 ' The string column is converted to Date by the VB conversion rules. A value
                 ' that is not a date throws.
-                GeboortedatumEersteSchooldag = CType(LeerlingRow("geboortedatum"), Date)
-                If GeboortedatumEersteSchooldag < #1/1/1980# OrElse GeboortedatumEersteSchooldag > Date.Now Then
+                Geboortedatum = CType(LeerlingRow("geboortedatum"), Date)
+                If Geboortedatum < #1/1/1980# OrElse Geboortedatum > Date.Now Then
                     _AantalFoutenBusinessRules.Leerling += 1
                     result = False
-                    msg = String.Format("Geboortedatum '{0}' ligt niet binnen 1980 en nu.", Format(GeboortedatumEersteSchooldag, Algemeen.LvsGUIDatumFormaat))
+                    msg = String.Format("Geboortedatum '{0}' ligt niet binnen 1980 en nu.", Format(Geboortedatum, Algemeen.LvsGUIDatumFormaat))
                     EDEXLogCollection.Add(New EdexLog(EdexLog.EDEXLogEnum.Bedrijfsregel, EdexLog.EDEXTabelEnum.Leerling, CInt(LeerlingRow("h_regelnr")), 0, msg))
                 Else
                     Dim jaargroep As String = LeerlingRow("jaargroep").ToString
@@ -366,30 +365,30 @@ Public Class EdexMLData
                         ' The age is counted from the first four characters of schooljaar. For
                         ' example, schooljaar "2008-2009" and a birth year of 2000 give 2008 -
                         ' 2000 + 1 = 9.
-                        Dim leeftijd As Integer = CInt(School("schooljaar").ToString.Substring(0, 4)) - GeboortedatumEersteSchooldag.Year + 1
+                        Dim leeftijd As Integer = CInt(School("schooljaar").ToString.Substring(0, 4)) - Geboortedatum.Year + 1
                         If Math.Abs(vLeeftijd - leeftijd) > 2 Then
                             _AantalFoutenBusinessRules.Leerling += 1
                             result = False
-                            msg = String.Format("Geboortedatum '{0}' verschilt meer dan 2 jaar met verwachte leetijd in opgegeven jaargroep '{1}'.", Format(GeboortedatumEersteSchooldag, Algemeen.LvsGUIDatumFormaat), jaargroep)
+                            msg = String.Format("Geboortedatum '{0}' verschilt meer dan 2 jaar met verwachte leetijd in opgegeven jaargroep '{1}'.", Format(Geboortedatum, Algemeen.LvsGUIDatumFormaat), jaargroep)
                             EDEXLogCollection.Add(New EdexLog(EdexLog.EDEXLogEnum.Bedrijfsregel, EdexLog.EDEXTabelEnum.Leerling, CInt(LeerlingRow("h_regelnr")), 0, msg))
                         End If
                     End If
                 End If
             End If
             If LeerlingRow("uitstroomdatum").ToString.Length > 0 Then
-                Referentiedatum = CType(LeerlingRow("uitstroomdatum"), Date)
+                Uitstroomdatum = CType(LeerlingRow("uitstroomdatum"), Date)
                 ' A leaving date is rejected when its year is before 1990 or when it is more
                 ' than 365 days after today. The birth-date comparison runs only when this
                 ' check passes.
-                If Referentiedatum.Year < 1990 Or Referentiedatum > Date.Now.AddDays(365) Then
+                If Uitstroomdatum.Year < 1990 Or Uitstroomdatum > Date.Now.AddDays(365) Then
                     _AantalFoutenBusinessRules.Leerling += 1
                     result = False
-                    msg = String.Format("Uitstroomdatum '{0}' ongeldig.", Format(Referentiedatum, Algemeen.LvsGUIDatumFormaat))
+                    msg = String.Format("Uitstroomdatum '{0}' ongeldig.", Format(Uitstroomdatum, Algemeen.LvsGUIDatumFormaat))
                     EDEXLogCollection.Add(New EdexLog(EdexLog.EDEXLogEnum.Bedrijfsregel, EdexLog.EDEXTabelEnum.Leerling, CInt(LeerlingRow("h_regelnr")), 0, msg))
-                ElseIf LeerlingRow("geboortedatum").ToString.Length > 0 AndAlso Referentiedatum < GeboortedatumEersteSchooldag Then
+                ElseIf LeerlingRow("geboortedatum").ToString.Length > 0 AndAlso Uitstroomdatum < Geboortedatum Then
                     _AantalFoutenBusinessRules.Leerling += 1
                     result = False
-                    msg = String.Format("Uitstroomdatum '{0}' eerder dan Geboortedatum '{1}'.", Format(Referentiedatum, Algemeen.LvsGUIDatumFormaat), Format(GeboortedatumEersteSchooldag, Algemeen.LvsGUIDatumFormaat))
+                    msg = String.Format("Uitstroomdatum '{0}' eerder dan Geboortedatum '{1}'.", Format(Uitstroomdatum, Algemeen.LvsGUIDatumFormaat), Format(Geboortedatum, Algemeen.LvsGUIDatumFormaat))
                     EDEXLogCollection.Add(New EdexLog(EdexLog.EDEXLogEnum.Bedrijfsregel, EdexLog.EDEXTabelEnum.Leerling, CInt(LeerlingRow("h_regelnr")), 0, msg))
                 End If
             End If

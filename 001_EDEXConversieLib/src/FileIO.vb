@@ -178,12 +178,12 @@ Public Class FileIO
     ''' </summary>
     Public Shared Function IsValidName(ByVal FileNameorPath As String) As Boolean
 
-        Dim fDriveInfo As IO.DirectoryInfo = Nothing
+        Dim fDirectoryInfo As IO.DirectoryInfo = Nothing
         Dim fFileInfo As IO.FileInfo = Nothing
         Dim Dummy As Boolean
         Try
-            fDriveInfo = New IO.DirectoryInfo(FileNameorPath)
-            If Not fDriveInfo.Exists Then
+            fDirectoryInfo = New IO.DirectoryInfo(FileNameorPath)
+            If Not fDirectoryInfo.Exists Then
                 fFileInfo = New IO.FileInfo(FileNameorPath)
                 Dummy = fFileInfo.Exists
             End If
@@ -193,7 +193,7 @@ Public Class FileIO
             If m_RaiseExceptions Then Throw ex
         Finally
             fFileInfo = Nothing
-            fDriveInfo = Nothing
+            fDirectoryInfo = Nothing
         End Try
 
     End Function
@@ -217,17 +217,17 @@ Public Class FileIO
                 fFileInfo = Nothing
             End Try
         Else
-            Dim fDriveInfo As IO.DirectoryInfo = Nothing
+            Dim fDirectoryInfo As IO.DirectoryInfo = Nothing
             Try
-                fDriveInfo = New IO.DirectoryInfo(FileNameorPath)
-                If fDriveInfo.Exists Then
+                fDirectoryInfo = New IO.DirectoryInfo(FileNameorPath)
+                If fDirectoryInfo.Exists Then
                     Return True
                 End If
             Catch ex As Exception
                 m_ex = ex
                 If m_RaiseExceptions Then Throw ex
             Finally
-                fDriveInfo = Nothing
+                fDirectoryInfo = Nothing
             End Try
         End If
         Return False
@@ -265,17 +265,17 @@ Public Class FileIO
                 If fFileStream IsNot Nothing Then fFileInfo = Nothing
             End Try
         Else
-            Dim fDriveInfo As IO.DirectoryInfo = Nothing
+            Dim fDirectoryInfo As IO.DirectoryInfo = Nothing
             Try
-                fDriveInfo = New IO.DirectoryInfo(FileNameorPath)
-                If fDriveInfo.Exists Then
+                fDirectoryInfo = New IO.DirectoryInfo(FileNameorPath)
+                If fDirectoryInfo.Exists Then
                     ' A read-only directory leaves the Try and falls through to False.
-                    If (fDriveInfo.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then Exit Try
+                    If (fDirectoryInfo.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then Exit Try
                     Return True
                 Else
                     ' A missing directory is probed by creating it and then deleting it again,
                     ' with every missing parent that the probe created.
-                    Dim created As IO.DirectoryInfo = fDriveInfo
+                    Dim created As IO.DirectoryInfo = fDirectoryInfo
                     Do While created.Parent IsNot Nothing AndAlso Not created.Parent.Exists
                         created = created.Parent
                     Loop
@@ -287,7 +287,7 @@ Public Class FileIO
                 m_ex = ex
                 If m_RaiseExceptions Then Throw ex
             Finally
-                If fDriveInfo IsNot Nothing Then fDriveInfo = Nothing
+                If fDirectoryInfo IsNot Nothing Then fDirectoryInfo = Nothing
             End Try
         End If
         Return False

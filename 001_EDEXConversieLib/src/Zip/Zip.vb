@@ -262,8 +262,7 @@ Public Class Zip
         ' writing a new one.
         blnZipping = False
 
-        ' Returns False for a Boolean function when the archive could not be opened.
-        If archive Is Nothing Then Return Nothing
+        If archive Is Nothing Then Return False
 
         If password Is Nothing = False Then
             archive.DefaultDecryptionPassword = password
@@ -409,7 +408,6 @@ Public Class Zip
         Finally
             archive = Nothing
         End Try
-        archive = Nothing
 
     End Function
 
