@@ -457,8 +457,8 @@ Public Class frmEDEX
     Private Function OpenConversie() As Boolean
 
         Dim edexMap As String = txtEdexMap.Text
-        Dim sch As String
-        Dim aantal As Integer
+        Dim schooljaar As String
+        Dim jaar As Integer
 
         lblVerwerkConvUitleg.Visible = True
         lblVerwerkConvUitleg.ForeColor = Color.DarkRed
@@ -482,19 +482,19 @@ Public Class frmEDEX
         End If
 
         ' Details wizard scherm zetten
-        sch = edexConv.Edex2000Data.GetSchooljaar
-        If sch.Length > 0 Then
+        schooljaar = edexConv.Edex2000Data.GetSchooljaar
+        If schooljaar.Length > 0 Then
             ' Schooljaar uit lln-yy bestand
-            cbSchooljaar.Text = sch
+            cbSchooljaar.Text = schooljaar
         Else
             ' File Write time (alleen wel als er ook echt een lln-yy bestand is)
-            aantal = System.IO.File.GetLastWriteTime(edexConv.Edex2000Data.EdexLLBestand).Year
+            jaar = System.IO.File.GetLastWriteTime(edexConv.Edex2000Data.EdexLLBestand).Year
             If System.IO.File.GetLastWriteTime(edexConv.Edex2000Data.EdexLLBestand).Month < 8 Then
-                aantal -= 1
+                jaar -= 1
             End If
             ' Index 0 is "1991-1992", so the index is year minus 1991. Only years 1991..2019 map
             ' to an item in the list; a later year leaves no year selected.
-            If aantal - 1991 < cbSchooljaar.Items.Count Then cbSchooljaar.SelectedIndex = aantal - 1991
+            If jaar - 1991 < cbSchooljaar.Items.Count Then cbSchooljaar.SelectedIndex = jaar - 1991
         End If
 
         lblVerwerkConvUitleg.Visible = False
@@ -587,7 +587,7 @@ Public Class frmEDEX
             ' the log are shown in either case.
             If edexConv.Converteer(cbSchooljaar.SelectedItem.ToString()) Then
                 ' Schrijf het EDEXML bestand
-                edexConv.EdexMLData.WriteXml((txtEdexmlBestandConv.Text))
+                edexConv.EdexMLData.WriteXml(txtEdexmlBestandConv.Text)
             End If
 
             ' Resultaat wizard scherm zetten
@@ -647,25 +647,25 @@ Public Class frmEDEX
     ' Bladeren naar het EDEXML bestand
     Private Sub btnBladerenEdexmlBestandConv_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBladerenEdexmlBestandConv.Click
 
-        Dim openXml As New SaveFileDialog
+        Dim saveXml As New SaveFileDialog
 
-        openXml.Title = "Selecteer de bestandsnaam voor het EDEXML bestand"
-        openXml.DefaultExt = "xml"
-        openXml.Filter = "XML bestanden|*.xml"
-        openXml.InitialDirectory = System.IO.Path.GetDirectoryName(txtEdexmlBestandConv.Text)
+        saveXml.Title = "Selecteer de bestandsnaam voor het EDEXML bestand"
+        saveXml.DefaultExt = "xml"
+        saveXml.Filter = "XML bestanden|*.xml"
+        saveXml.InitialDirectory = System.IO.Path.GetDirectoryName(txtEdexmlBestandConv.Text)
         ' The dialog result is not checked. FileName is not preset, so it is empty after Cancel
         ' and the current name is kept.
-        openXml.ShowDialog()
-        If openXml.FileName.Length > 0 Then
-            txtEdexmlBestandConv.Text = openXml.FileName
+        saveXml.ShowDialog()
+        If saveXml.FileName.Length > 0 Then
+            txtEdexmlBestandConv.Text = saveXml.FileName
         End If
 
     End Sub
 
     Private Sub StartValidatie()
 
-        Dim b As Boolean
-        Dim c As Boolean
+        Dim metBedrijfsregels As Boolean
+        Dim isGoed As Boolean
         Dim edexmlBestand As String
         Dim cNiveau As EDEXConversieLib.EdexMLValidator.ControleNiveau
         Dim resultaat As String
@@ -684,24 +684,24 @@ Public Class frmEDEX
             edexMLData = New EDEXConversieLib.EdexMLData
             edexmlBestand = txtEdexmlBestand.Text
             edexValid.XmlFile = edexmlBestand
-            b = False
+            metBedrijfsregels = False
             ' Levels 2 and 3 both ask the validator for Valid. Level 3 only adds the business-rule
-            ' check through b.
+            ' check through metBedrijfsregels.
             If chkNiveau3.Checked Then
                 cNiveau = EDEXConversieLib.EdexMLValidator.ControleNiveau.Valid
-                b = True
+                metBedrijfsregels = True
             ElseIf chkNiveau2.Checked Then
                 cNiveau = EDEXConversieLib.EdexMLValidator.ControleNiveau.Valid
             ElseIf chkNiveau1.Checked Then
                 cNiveau = EDEXConversieLib.EdexMLValidator.ControleNiveau.WellFormed
             End If
-            c = edexValid.Controleer(cNiveau)
+            isGoed = edexValid.Controleer(cNiveau)
             ' Business rules run only on a file that passed the schema check. Loading a file that
             ' failed it is skipped.
-            If c Then
-                If b Then
+            If isGoed Then
+                If metBedrijfsregels Then
                     edexMLData.Load(edexmlBestand)
-                    c = edexMLData.CheckBusinessRules
+                    isGoed = edexMLData.CheckBusinessRules
                 End If
             End If
 
@@ -727,9 +727,9 @@ Public Class frmEDEX
                 result = result & "\tab Valid\par"
             End If
             If chkNiveau3.Checked Then
-                ' c holds the combined outcome, so a schema failure also shows the business-rules
-                ' line as failed.
-                If c Then
+                ' isGoed holds the combined outcome, so a schema failure also shows the
+                ' business-rules line as failed.
+                If isGoed Then
                     result = result & goedRtf
                 Else
                     result = result & foutRtf
@@ -744,7 +744,7 @@ Public Class frmEDEX
 
             lblResultaatValidUitleg.Visible = False
             pnlResultaatValid1.Visible = True
-            If Not c Then
+            If Not isGoed Then
                 ' The log goes next to the checked file. For example, D:\data\school.xml gives
                 ' D:\data\school_controle.log. Both the validator and the data log are written to
                 ' this one file.

@@ -17,9 +17,9 @@ Public Class frmLog
         InitializeComponent()
         ' The order of these three adds fixes the icon indices that AddLogRegels uses: 0 is info,
         ' 1 is warning and 2 is error.
-        imgDetails.Images.Add(DirectCast(GetResBitmap("Melding_info.mbmp"), Image))
-        imgDetails.Images.Add(DirectCast(GetResBitmap("Melding_waarschuwing.mbmp"), Image))
-        imgDetails.Images.Add(DirectCast(GetResBitmap("Melding_fout.mbmp"), Image))
+        imgDetails.Images.Add(GetResBitmap("Melding_info.mbmp"))
+        imgDetails.Images.Add(GetResBitmap("Melding_waarschuwing.mbmp"))
+        imgDetails.Images.Add(GetResBitmap("Melding_fout.mbmp"))
         lblTitle.Text = title
     End Sub
     Public Sub New(ByVal title As String, ByVal edexLogCollection As EDEXConversieLib.EdexLogCollection, ByVal logSoort As LogType)
